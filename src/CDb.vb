@@ -216,7 +216,7 @@ Friend Class CDb
     End Sub
 
     ''' <summary>
-    ''' The checks run in order: existence, non-empty, exact length CDbHeader.size, then checksum.
+    ''' The checks run in order: existence, non-empty, exact length CDbHeader.get_size(), then checksum.
     ''' The first failure throws, and nothing is returned.
     ''' </summary>
     Friend Shared Function ReadDbHeader(ByVal filename As String) As Byte()
@@ -228,7 +228,7 @@ Friend Class CDb
         End If
 
         ' A header that is one byte short or long is rejected before the checksum is tried.
-        If bytes.Length <> CDbHeader.size Then
+        If bytes.Length <> CDbHeader.get_size() Then
             Throw New modException.FileFormatErrorException("error in database header", filename)
         End If
 

@@ -9,6 +9,14 @@
 ''' </summary>
 Class CDbRecord
 
+    ''' <summary>
+    ''' The field types stored as a 2-byte big-endian number: alarm number and selection index.
+    ''' </summary>
+    Friend Enum DbFieldType
+        FieldInt16 = 21
+        FieldUint16 = &H33
+    End Enum
+
     ' ---------------------------
     ' |     |  field 1   |  2  |
     ' ---------------------------
@@ -326,7 +334,7 @@ Class CDbRecord
             setFieldFrombyteArray(iField, fieldBytes)
 
             Dim record As New CDbFieldInRecord(m_db_header, iField)
-            record.Bin = fieldBytes
+            record.set_Bin(fieldBytes)
             Me.m_fieldsInRecord(iField) = record
 
         Next iField

@@ -278,10 +278,10 @@ Friend Class CTagNumber
             strIsoLong = String.Format("A{0}{1:D2}{2:D2}{3}{4:D4}{5:D12}", RetaggingCounter, SpeciesCode, _
                                        ReservedZone, strDataBlockPresentIsoLong(), CountryCode, Nic)
         Else
-            ' Takes bits 52-63 of Nic as the 4-digit prefix.
+            ' Takes bits 52-63 of the raw tag as the 4-digit prefix.
             ' convert_str_iso_long_r_to_tagNumber64 reverses this by shifting the prefix back
             ' to bit 52.
-            Dim tmpcode As Integer = CInt((Nic >> 52) And 4095UL)
+            Dim tmpcode As Integer = CInt((m_tagNumber64 >> 52) And 4095UL)
             ' Keeps the low 52 bits of the raw tag (mask 2^52 - 1). They are printed as 16
             ' digits after the prefix.
             Dim tmpnational As Long = CLng(m_tagNumber64) And 4503599627370495

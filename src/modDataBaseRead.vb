@@ -107,7 +107,7 @@ Module modDataBaseRead
         ' fills these columns by position from getFieldsAsStringArray.
         recordTable.Columns.Add("EID")
         For dbFieldIndex = 0 To dbFieldDefinitions.Count - 1
-            recordTable.Columns.Add(dbFieldDefinitions(dbFieldIndex).FieldNameExt)
+            recordTable.Columns.Add(dbFieldDefinitions(dbFieldIndex).get_FieldNameExt())
         Next
 
         ' -- for all records
@@ -140,6 +140,26 @@ Module modDataBaseRead
         myAbDataBase.DataTable = recordTable
 
         read_database = myAbDataBase
+
+    End Function
+
+    ''' <summary>
+    ''' Names the database of each slot from its header. A slot whose header is missing, erased or
+    ''' fails its check keeps the empty pair, whose Key is Nothing.
+    ''' </summary>
+    Public Function list_databases(ByVal strDriveName As String) As KeyValuePair(Of String, Integer)()
+        Dim databases(CDb.MAX_DATATABLES_in_READER - 1) As KeyValuePair(Of String, Integer)
+        Dim dbHeader As CDbHeader
+
+        For dataBaseNumber0 As Integer = 0 To databases.Length - 1
+            Try
+                dbHeader = New CDbHeader(CType(modRawSerialize.RawDeserialize(CDb.ReadDbHeader(CDb.get_filename_db_header(strDriveName, dataBaseNumber0)), GetType(CDbHeader.db_header_t)), CDbHeader.db_header_t))
+                databases(dataBaseNumber0) = New KeyValuePair(Of String, Integer)(dbHeader.getDataBaseName(), dataBaseNumber0)
+            Catch ex As Exception
+            End Try
+        Next
+
+        Return databases
 
     End Function
 

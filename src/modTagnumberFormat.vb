@@ -9,19 +9,19 @@ Module modTagnumberFormat
 
         Select Case tagNumberFormat
 
-            Case abApplication.enumEIDFormat.ASCII15
+            Case abApplication.enumEIDFormat.ShortASCII15
                 Return tag.strASCII15()
 
-            Case abApplication.enumEIDFormat.ASCII16
+            Case abApplication.enumEIDFormat.ShortASCII16
                 Return tag.strASCII16()
 
-            Case abApplication.enumEIDFormat.iso_24631_2_country_code_appended
+            Case abApplication.enumEIDFormat.ISO24631
                 Return tag.strIso24631
 
-            Case abApplication.enumEIDFormat.hex
+            Case abApplication.enumEIDFormat.Hex
                 Return tag.strHEX
 
-            Case abApplication.enumEIDFormat.iso_11784_11785
+            Case abApplication.enumEIDFormat.ISO_long
                 Return tag.strIsoLong
 
             ' Any format not listed above falls back to strNLIS.
