@@ -216,8 +216,8 @@ Friend Class CDb
     End Sub
 
     ''' <summary>
-    ''' The checks run in order: existence, non-empty, exact length CDbHeader.get_size(), then checksum.
-    ''' The first failure throws, and nothing is returned.
+    ''' The checks run in order: existence, non-empty, exact length CDbHeader.get_size(), then
+    ''' checksum. The first failure throws, and nothing is returned.
     ''' </summary>
     Friend Shared Function ReadDbHeader(ByVal filename As String) As Byte()
         checkFileExists(filename)

@@ -149,11 +149,13 @@ Module modDataBaseRead
     ''' </summary>
     Public Function list_databases(ByVal strDriveName As String) As KeyValuePair(Of String, Integer)()
         Dim databases(CDb.MAX_DATATABLES_in_READER - 1) As KeyValuePair(Of String, Integer)
+        Dim header() As Byte
         Dim dbHeader As CDbHeader
 
         For dataBaseNumber0 As Integer = 0 To databases.Length - 1
             Try
-                dbHeader = New CDbHeader(CType(modRawSerialize.RawDeserialize(CDb.ReadDbHeader(CDb.get_filename_db_header(strDriveName, dataBaseNumber0)), GetType(CDbHeader.db_header_t)), CDbHeader.db_header_t))
+                header = CDb.ReadDbHeader(CDb.get_filename_db_header(strDriveName, dataBaseNumber0))
+                dbHeader = New CDbHeader(CType(modRawSerialize.RawDeserialize(header, GetType(CDbHeader.db_header_t)), CDbHeader.db_header_t))
                 databases(dataBaseNumber0) = New KeyValuePair(Of String, Integer)(dbHeader.getDataBaseName(), dataBaseNumber0)
             Catch ex As Exception
             End Try

@@ -21,6 +21,8 @@ Public Class CommandLineTests
         End Using
     End Function
 
+    Private ReadOnly versionLine As String = "Priretra Bridge " & abApplication.Version().ToString() & vbNewLine
+
     Private Function ReadOut() As String
         Return File.ReadAllText(Path.Combine(folder, "out.txt"))
     End Function
@@ -28,17 +30,17 @@ Public Class CommandLineTests
     <Fact>
     Public Sub VersionGoesToTheOutputFile()
         Assert.Equal(0, Run("-v -o out.txt"))
-        Assert.Equal(appVersionString() & vbNewLine, ReadOut())
+        Assert.Equal(versionLine, ReadOut())
     End Sub
 
     <Fact>
     Public Sub OutputFileIsEmptiedFirstOrAppendedTo()
         WriteFile(folder, "out.txt", "before" & vbNewLine)
         Assert.Equal(0, Run(">> out.txt -v"))
-        Assert.Equal("before" & vbNewLine & appVersionString() & vbNewLine, ReadOut())
+        Assert.Equal("before" & vbNewLine & versionLine, ReadOut())
 
         Assert.Equal(0, Run("-v -o out.txt"))
-        Assert.Equal(appVersionString() & vbNewLine, ReadOut())
+        Assert.Equal(versionLine, ReadOut())
 
         Assert.Equal(-21, Run("-v -o missing/out.txt"))
     End Sub
