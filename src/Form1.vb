@@ -310,6 +310,8 @@ Class Form1
 
         myLog.Clear()
 
+        bCancel = False
+
         If Not waitForDrive() Then
             Exit Sub
         End If
@@ -396,6 +398,8 @@ Class Form1
     Public Sub eraseDatabaseOnReader(ByVal dbNumber0 As Integer)
 
         myLog.Clear()
+
+        bCancel = False
 
         If Not waitForDrive() Then
             Exit Sub

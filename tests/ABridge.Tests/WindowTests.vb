@@ -99,6 +99,26 @@ Public Class WindowTests
     End Sub
 
     <Fact>
+    Public Sub EraseAndListWaitForDriveAfterAnEarlierEscape()
+        Using form As Form1 = ShowMainWindow()
+            form.MenuItemListDatabases.Available = True
+            For Each item As ToolStripMenuItem In {form.MenuItemEraseDatabase, form.MenuItemListDatabases}
+                ' An Esc pressed while nothing waits leaves bCancel set for the next wait.
+                PressEscape(form)
+                Dim ticksWaiting As Integer = 0
+                RunAsUser(Sub() item.PerformClick(), Function(dialog) DialogResult.Yes,
+                    Sub()
+                        If Not WaitingForDrive(form) Then Return
+                        ticksWaiting += 1
+                        If ticksWaiting = 2 Then PressEscape(form)
+                    End Sub)
+                Assert.Equal(2, ticksWaiting)
+                Assert.Contains("cancelled by user", form.RichTextBox1.Text)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EraseAsksFirstAndMultiDbModeAsksForTheNumber()
         Using form As Form1 = ShowMainWindow()
             Dim dialogs As List(Of Form) = RunAsUser(
