@@ -30,6 +30,13 @@ Friend Class CConvert
         Return u16
     End Function
 
+    ''' <summary>
+    ''' Reads the same two bytes as a signed number in two's complement, so FF FF gives -1.
+    ''' </summary>
+    Public Shared Function bytes_2_to_int16_be(ByVal bytes2() As Byte, ByVal offset As Integer) As Short
+        Return BitConverter.ToInt16(BitConverter.GetBytes(bytes_2_to_uint16_be(bytes2, offset)), 0)
+    End Function
+
     Public Shared Function uint16_to_bytes_le(ByVal u16 As UShort) As Byte()
         Dim bytes As New List(Of Byte)
         bytes.Add(CByte(u16 And &HFF))

@@ -10,11 +10,11 @@ Friend Class CCsv
         End If
 
         ' Leading and trailing quotes and spaces are removed, inner quotes are doubled, and the
-        ' value is quoted only if it contains the separator. For example, the value  say "hi", ok
-        ' with separator "," becomes "say ""hi"", ok".
+        ' value is quoted if it contains the separator or a quote. For example, the value  say
+        ' "hi", ok with separator "," becomes "say ""hi"", ok".
         Dim s As String = value.Trim(New Char() {""""c, " "c})
         s = s.Replace("""", """""")
-        If s.Contains(separator) Then
+        If s.Contains(separator) OrElse s.Contains("""") Then
             s = """" & s & """"
         End If
         Return s
@@ -24,8 +24,9 @@ Friend Class CCsv
         Dim sb As New System.Text.StringBuilder
         Dim lastIndex As Integer = dr.Cells.Count - 1
         For i As Integer = 0 To lastIndex
-            ' CStr of an empty cell gives Nothing, which csv_out_string turns into an empty field.
-            sb.Append(csv_out_string(CStr(dr.Cells(i).Value), separator))
+            ' Convert.ToString gives an empty string for an empty or DBNull cell, so it becomes an
+            ' empty field.
+            sb.Append(csv_out_string(Convert.ToString(dr.Cells(i).Value), separator))
             If i < lastIndex Then
                 sb.Append(separator)
             End If

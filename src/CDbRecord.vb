@@ -181,6 +181,7 @@ Class CDbRecord
 
         m_fields(fieldIndex) = newField
 
+        Return True
     End Function
 
 
@@ -220,7 +221,9 @@ Class CDbRecord
 
 
         Select Case fieldType
-            Case DbFieldType.FieldInt16, DbFieldType.FieldUint16
+            Case DbFieldType.FieldInt16
+                s = CStr(CConvert.bytes_2_to_int16_be(fieldValueBytes, 0))
+            Case DbFieldType.FieldUint16
                 val = CConvert.bytes_2_to_uint16_be(fieldValueBytes)
                 s = CStr(val)
 
@@ -260,7 +263,9 @@ Class CDbRecord
         If Not (New CCrc16()).isCrcRightOk(getFieldAsByteArray(m_fields(fieldIndex))) Then Return s
 
         Select Case m_db_header.getFieldType(fieldIndex)
-            Case DbFieldType.FieldInt16, DbFieldType.FieldUint16
+            Case DbFieldType.FieldInt16
+                s = CStr(CConvert.bytes_2_to_int16_be(m_fields(fieldIndex).contents, 0))
+            Case DbFieldType.FieldUint16
                 val = CConvert.bytes_2_to_uint16_be(m_fields(fieldIndex).contents)
                 s = CStr(val)
 
@@ -338,6 +343,7 @@ Class CDbRecord
             Me.m_fieldsInRecord(iField) = record
 
         Next iField
+        Return True
     End Function
 
 

@@ -19,6 +19,7 @@ Friend Class CLog
         End Get
         Set
             m_text = Value
+            If m_text Is Nothing Then Return
             m_backColor = m_text.BackColor
             ' Captured when the box is assigned, so later colour changes on the box do not affect
             ' normal log lines.
@@ -30,8 +31,10 @@ Friend Class CLog
         If Not (m_text Is Nothing) Then
 
             With m_text
-                ' Setting the colour first and then SelectedText inserts the line at the caret in
-                ' that colour, replacing any text the user has selected.
+                ' The caret goes to the end first, so the line is appended in that colour whatever
+                ' the user has clicked or selected.
+                .SelectionStart = .TextLength
+                .SelectionLength = 0
                 .SelectionColor = col
                 .SelectedText = s & vbNewLine
 

@@ -284,7 +284,7 @@ Friend Class CTagNumber
             Dim tmpcode As Integer = CInt((m_tagNumber64 >> 52) And 4095UL)
             ' Keeps the low 52 bits of the raw tag (mask 2^52 - 1). They are printed as 16
             ' digits after the prefix.
-            Dim tmpnational As Long = CLng(m_tagNumber64) And 4503599627370495
+            Dim tmpnational As Long = CLng(m_tagNumber64 And 4503599627370495UL)
             strIsoLong = String.Format("R{0:D4}{1:D16}", tmpcode, tmpnational)
         End If
         Return strIsoLong
@@ -398,6 +398,7 @@ Friend Class CTagNumber
         m_nationalIdentificationCode = x
         m_tagNumber64 = m_tagNumber64 Or x
 
+        Return True
     End Function
 
     '****************************************************************************
@@ -422,6 +423,7 @@ Friend Class CTagNumber
         ' Sets bit 63 only when AutoSetAnimalBit is on.
         setAnimalBit()
 
+        Return True
     End Function
 
     '****************************************************************************

@@ -101,7 +101,7 @@ Partial Class FormShowSyntax
         '
         Me.LabelFontBold.AutoSize = True
         Me.LabelFontBold.BackColor = System.Drawing.Color.Black
-        Me.LabelFontBold.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LabelFontBold.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.LabelFontBold.ForeColor = System.Drawing.Color.Lime
         Me.LabelFontBold.Location = New System.Drawing.Point(136, 316)
         Me.LabelFontBold.Name = "LabelFontBold"

@@ -26,6 +26,7 @@ Friend Class Form_ShowException
     ' read-only scrolling details box, while only the short message goes on the button.
     form.TextBoxDetails.Text = ex.ToString()
     form.ShowDialog()
+    form.Dispose()
   End Sub
 
   Private Sub FormException_KeyPress(ByVal sender As Object,

@@ -90,9 +90,9 @@ Public Class abApplication
 	''' </summary>
 	''' <returns>the version of the ABridge library</returns>
 	Public Shared Function Version() As System.Version
-		' My.Application.Info describes the assembly this class is compiled into, so this reports
-		' the library's version, not the host application's.
-		Return My.Application.Info.Version
+		' Taken from the assembly this class is compiled into, so a host program that references
+		' it gets the library's version, not its own.
+		Return GetType(abApplication).Assembly.GetName().Version
 	End Function
 
 	Public Shared Sub dontDoIt()

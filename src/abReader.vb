@@ -162,10 +162,9 @@ Public Class abReader
                     ' then, so a slower reply counts as failure.
                     Threading.Thread.Sleep(100)
                     Dim d As String = .ReadExisting
-                    ' Trim strips CR and LF only at the ends. "[XRMSC]\r\n[XRMSCOK]\r\n" becomes
-                    ' "[XRMSC]\r\n[XRMSCOK]", which does not equal the expected
-                    ' echo-plus-acknowledgement string.
-                    Dim s As String = d.Trim(ControlChars.Cr, ControlChars.Lf)
+                    ' Every CR and LF is dropped, so the echo and the acknowledgement on lines of
+                    ' their own, "[XRMSC]\r\n[XRMSCOK]\r\n", read as "[XRMSC][XRMSCOK]".
+                    Dim s As String = d.Replace(ControlChars.Cr, "").Replace(ControlChars.Lf, "")
                     success = (s = "[XRMSC][XRMSCOK]")
                 End If
             Catch ex As Exception

@@ -97,12 +97,11 @@ Public Class abTrace
 	End Property
 
 	''' <summary>
-	''' Gated on verbose, not info. Callers that check IsLogLevelInfo before calling this produce
-	''' nothing at level 3.
+	''' Gated on info, so level 3 and above show it.
 	''' </summary>
 	Friend Shared Sub WriteLineInfo(ByVal text As String)
 		'wird in aller Regel durch einen Event empfangen
-		If Not IsLogLevelVerbose() Then Exit Sub
+		If Not IsLogLevelInfo() Then Exit Sub
 
 		' When bCommandMode is set, text goes to cout and no event is raised, so handlers receive
 		' nothing.
@@ -114,14 +113,14 @@ Public Class abTrace
 		End If
 	End Sub
 	Friend Shared Sub WriteLineInfo(ByVal format As String, ByVal ParamArray a() As String)
-		If Not IsLogLevelVerbose() Then Exit Sub
+		If Not IsLogLevelInfo() Then Exit Sub
 
 		' The String array is passed as String.Format's object array, so {0} and {1} take its
 		' first and second elements.
 		WriteLineInfo(String.Format(format, a))
 	End Sub
 	Friend Shared Sub WriteInfo(ByVal text As String)
-		If Not IsLogLevelVerbose() Then Exit Sub
+		If Not IsLogLevelInfo() Then Exit Sub
 
 		If bCommandMode Then
 			' Raises the same event as WriteLineInfo, so event handlers cannot tell a partial line

@@ -187,11 +187,12 @@ Public Structure db_field_definition_t
     ''' <remarks></remarks>
     Public Property FieldFlags() As UInt16
         Get
-            Return (CByte(m_db_field_definition.flags8 << &H0) Or m_db_field_definition.flags8_1)
+            Return (CByte(m_db_field_definition.flags8 << &H0) Or (CUShort(m_db_field_definition.flags8_1) << 8))
         End Get
         Set(ByVal Value As UInt16)
-            m_db_field_definition.flags8 = Value >> 8
-            m_db_field_definition.flags8_1 = Value And &HFF
+            ' The low byte goes to flags8, as in string2DbFieldDefinition, and reaches the header.
+            m_db_field_definition.flags8 = Value And &HFF
+            m_db_field_definition.flags8_1 = Value >> 8
         End Set
     End Property
     ''' <summary>
@@ -295,10 +296,10 @@ Public Structure db_field_definition_t
         Me.m_db_field_definition.fieldNumber = fieldNumber
         Dim fieldType As Byte
         If sTokens.Length > 0 Then Me.m_db_field_definition.fieldName = sTokens(0)
-        ' Length defaults to 20 when absent and is capped at 20; Val of a non-numeric token gives
-        ' 0, which the header later treats as an undefined column in updateDbHeader.
+        ' Length defaults to 20 when absent and is capped at 20; a non-numeric or negative token
+        ' gives 0, which the header later treats as an undefined column in updateDbHeader.
         Me.m_db_field_definition.fieldLen = 20
-        If sTokens.Length > 1 Then Me.m_db_field_definition.fieldLen = Val(sTokens(1))
+        If sTokens.Length > 1 Then Me.m_db_field_definition.fieldLen = Math.Min(Math.Max(Val(sTokens(1)), 0), 255)
         If Me.m_db_field_definition.fieldLen > 20 Then Me.m_db_field_definition.fieldLen = 20
 
         If (sTokens.Length > 2) Then

@@ -66,8 +66,13 @@ Friend Class CDbFieldInRecord
                     flagForByteArray2Uint16 = False
             End Select
             If flagForByteArray2Uint16 Then
-                ' Numeric types turn the big-endian value back into text.
-                Me.m_text = CConvert.bytes_2_to_uint16_be(byteArray, 3)
+                ' Numeric types turn the big-endian value back into text; type 21 is signed, so
+                ' FF FF reads as -1.
+                If Me.m_defFieldType = 21 Then
+                    Me.m_text = CConvert.bytes_2_to_int16_be(byteArray, 3)
+                Else
+                    Me.m_text = CConvert.bytes_2_to_uint16_be(byteArray, 3)
+                End If
             Else
                 Me.m_text = CConvert.byteArrayToString(byteArray, 3)
             End If

@@ -2,20 +2,21 @@ Friend Module modAPI
 
     ''' <summary>
     ''' The field order follows the Win32 MSG record, because it is passed by reference to the
-    ''' user32 functions below and marshalled field by field.
+    ''' user32 functions below and marshalled field by field; wParam and lParam are pointer-sized
+    ''' there, so they are IntPtr here.
     ''' </summary>
     Friend Structure MSG
         Public hWnd As IntPtr
         Public message As Integer
-        Public wParam As Integer
-        Public lParam As Integer
+        Public wParam As IntPtr
+        Public lParam As IntPtr
         Public time As Integer
         Public pt As Point
     End Structure
 
     Private Declare Auto Function PeekMessage Lib "user32.dll" (ByRef lpMsg As MSG, ByVal hWnd As IntPtr, ByVal wMsgFilterMin As Integer, ByVal wMsgFilterMax As Integer, ByVal wRemoveMsg As Integer) As Boolean
     Private Declare Function TranslateMessage Lib "user32.dll" (ByRef lpMsg As MSG) As Integer
-    Private Declare Function DispatchMessage Lib "user32.dll" Alias "DispatchMessageA" (ByRef lpMsg As MSG) As Integer
+    Private Declare Auto Function DispatchMessage Lib "user32.dll" (ByRef lpMsg As MSG) As Integer
 
     ''' <summary>
     ''' allow user to abort, but don't freeze the controller-library

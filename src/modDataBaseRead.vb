@@ -87,10 +87,12 @@ Module modDataBaseRead
         lenDbIndex = CDbIndex.get_size
         For dbIndexIndex = 0 To numberOfTags - 1
             tagDefinition = New CDbIndex
-            ' An index entry that fails set_from_byte_array is left out without error, so the
-            ' entries after it move down one position in tagDefinitions.
+            ' An index entry that fails set_from_byte_array keeps its place with tag number 0, so
+            ' each entry after it still pairs with its own record.
             If tagDefinition.set_from_byte_array(modUtl.midB(db.DbIndex, dbIndexIndex * lenDbIndex, lenDbIndex)) Then
                 tagDefinitions.Add(tagDefinition)
+            Else
+                tagDefinitions.Add(New CDbIndex)
             End If
         Next
 
@@ -120,7 +122,7 @@ Module modDataBaseRead
             dbRecord.IndexField = tagDefinitions(dbRecordIndex).getTagNumber64
             ' -- and write to dataset
             Dim newRow As DataRow = recordTable.NewRow
-            ' Records are paired with tags by position, so a record without a usable index entry
+            ' Records are paired with tags by position, so a record past the last index entry
             ' makes the tagDefinitions lookup above throw outside this Try. A row that does not
             ' fit the columns is shown in a message box and skipped, and the loop continues.
             Try

@@ -25,8 +25,9 @@ Module modDb
             ' get array of field names
             fields = MyReader.ReadFields
 
-            ' A header with fewer than two fields is rejected as an invalid format.
-            If fields.Length < 2 Then
+            ' An empty file, or a header with fewer than two fields, is rejected as an invalid
+            ' format.
+            If fields Is Nothing OrElse fields.Length < 2 Then
                 Throw New IO.InvalidDataException("invalid file format """ & path & """" & vbCrLf)
             End If
 

@@ -97,8 +97,8 @@ Module modException
     End Sub
 
     Sub show_exception_ex(ByVal ex As Exception)
-        ' Displays the full ToString text of m_ex, including exception type and stack trace.
-        MsgBox(m_ex.ToString, MsgBoxStyle.Information, Nothing)
+        ' Displays the full ToString text of ex, including exception type and stack trace.
+        MsgBox(ex.ToString, MsgBoxStyle.Information, Nothing)
     End Sub
 
 End Module

@@ -27,7 +27,7 @@ Module modPortList
     End Enum
     ' win32 API calls
     Declare Function SetupDiGetClassDevs Lib "setupapi.dll" Alias "SetupDiGetClassDevsA" (ByRef ClassGuid As Guid, ByVal Enumerator As String, ByVal hwndParent As IntPtr, ByVal flags As UInt32) As IntPtr
-    Declare Function SetupDiDestroyDeviceInfoList Lib "setupapi.dll" (ByVal DeviceInfoSet As Integer) As Integer
+    Declare Function SetupDiDestroyDeviceInfoList Lib "setupapi.dll" (ByVal DeviceInfoSet As IntPtr) As Integer
     Declare Function SetupDiGetDeviceRegistryProperty Lib "setupapi.dll" Alias "SetupDiGetDeviceRegistryPropertyA" (ByVal DeviceInfoSet As IntPtr, ByRef DeviceInfoData As SP_DEVINFO_DATA, ByVal aProperty As UInt32, ByRef PropertyRegDataType As Int32, ByVal PropertyBuffer As String, ByVal PropertyBufferSize As UInt32, ByRef RequiredSize As UInt32) As Boolean
     Declare Function SetupDiEnumDeviceInfo Lib "setupapi.dll" (ByVal DeviceInfoSet As IntPtr, ByVal MemberIndex As Int32, ByRef DeviceInfoData As SP_DEVINFO_DATA) As Boolean
 
@@ -251,7 +251,7 @@ Module modPortList
                 If result = 0 Then
                     ' A trailing null is dropped: "COM3" plus null gives bufferSize 5, character 5
                     ' is Chr(0), and Left keeps "COM3".
-                    If Asc(Mid(buffer, bufferSize, 1)) = 0 Then  ' when using sys file, pName string is endZero (total string length - 1)
+                    If bufferSize > 0 AndAlso Asc(Mid(buffer, bufferSize, 1)) = 0 Then  ' when using sys file, pName string is endZero (total string length - 1)
                         buffer = Left(buffer, bufferSize - 1)
                     Else                                        ' when using xp inf file, pName string is not endZero (total string length)
                         buffer = Left(buffer, bufferSize)
@@ -284,7 +284,9 @@ Module modPortList
 
 
 errHandler:
-        ' This is reached through On Error and returns whatever ports were added before the error.
+        ' This is reached through On Error, frees a device list that was opened and returns
+        ' whatever ports were added before the error.
+        If hDevInfo <> IntPtr.Zero Then SetupDiDestroyDeviceInfoList(hDevInfo)
         Return comPorts 'on error
     End Function
 

@@ -13,10 +13,11 @@ Module modRawSerialize
 
         buffer = Marshal.AllocHGlobal(rawSize)
         ' False, because the freshly allocated block holds no earlier structure that would need
-        ' releasing.
+        ' releasing; DestroyStructure releases what StructureToPtr made before the block is freed.
         Marshal.StructureToPtr(anything, buffer, False)
         ReDim rawDatas(rawSize - 1)
         Marshal.Copy(buffer, rawDatas, 0, rawSize)
+        Marshal.DestroyStructure(buffer, anything.GetType())
         Marshal.FreeHGlobal(buffer)
         Return rawDatas
 

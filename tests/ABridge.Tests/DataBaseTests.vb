@@ -12,7 +12,7 @@ Public Class DataBaseTests
         herd.SaveCSV(Path.Combine(folder, "out.csv"))
 
         Assert.Equal(CsvLines("EID,Name:10:E:S,Alarm::E:A,Weight:6:E:N:2",
-                              "982000123456789,Bella,3,450",
+                              "982000123456789,Bella,-3,450",
                               "982000123456790,""Di """"D"""", Jr"",70000,512"),
                      File.ReadAllText(Path.Combine(folder, "out.csv")))
     End Sub
@@ -54,6 +54,16 @@ Public Class DataBaseTests
         Assert.Equal(written, definition.get_FieldNameExt())
     End Sub
 
+    <Fact>
+    Public Sub FlagsSetOnADefinitionReachTheHeaderAsParsedFlagsDo()
+        Dim parsed As New CDbHeader(1), flagged As New CDbHeader(1)
+        Call New CDbFieldDefinition("Name:10:E:S", 1).register_field_in_dbHeader(0, parsed)
+        Dim definition As New CDbFieldDefinition("Name:10::S", 1)
+        definition.FieldFlags = CDbFieldDefinition.FLAGS16.AllowEdit
+        definition.register_field_in_dbHeader(0, flagged)
+        Assert.Equal(parsed.getBin(), flagged.getBin())
+    End Sub
+
     <Theory>
     <InlineData(abApplication.enumEIDFormat.ISO24631, "1000000982123456789012")>
     <InlineData(abApplication.enumEIDFormat.ISO_long, "A0000000982123456789012")>
@@ -73,6 +83,10 @@ Public Class DataBaseTests
         Assert.Equal("R01230000000000001234", formatEID(tag.TagNumber64, abApplication.enumEIDFormat.ISO_long))
         tag = New CTagNumber("no. 982/123456789012", True)
         Assert.Equal("1000000982123456789012", formatEID(tag.TagNumber64, abApplication.enumEIDFormat.ISO24631))
+        ' Bit 63 set by the parser alone leaves the animal flag off: the R form takes bits 52-63.
+        tag = New CTagNumber("982123456789012", True)
+        Assert.Equal("R20480270053561408020", tag.strIsoLong())
+        Assert.Equal(tag.TagNumber64, New CTagNumber(tag.strIsoLong()).TagNumber64)
     End Sub
 
 End Class

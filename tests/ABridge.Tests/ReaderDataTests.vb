@@ -19,11 +19,36 @@ Public Class ReaderDataTests
         downloaded.SaveCSV(Path.Combine(drive, "out.csv"))
 
         Assert.Equal("herd", downloaded.Name)
-        ' The row without EID is not uploaded, and the alarm field keeps the low 16 bits.
+        ' The row without EID is not uploaded, and the alarm field keeps the low 16 bits, signed.
         Assert.Equal(CsvLines("EID,Name:10:E:3,Alarm::E:21,Weight:6:E:2:2",
-                              "1000000982000123456789,Bella,3,450",
+                              "1000000982000123456789,Bella,-3,450",
                               "1000000982000123456790,""Di """"D"""", Jr"",4464,512"),
                      File.ReadAllText(Path.Combine(drive, "out.csv")))
+    End Sub
+
+    <Fact>
+    Public Sub RecordReportsItsFieldsSetAndReadsANegativeAlarmBack()
+        Dim header As New CDbHeader(1)
+        Call New CDbFieldDefinition("Alarm::E:A", 1).register_field_in_dbHeader(0, header)
+        Dim record As New CDbRecord(header)
+        Assert.True(record.setFieldFromText(0, "-3", 0))
+        Assert.Equal("-3", record.getFieldText2(0))
+        Dim loaded As New CDbRecord(header)
+        Assert.True(loaded.set_from_byte_array(record.getBin()))
+        Assert.Equal("-3", loaded.getFieldTextFromRecordBytes(record.getBin(), 0))
+    End Sub
+
+    <Fact>
+    Public Sub DownloadKeepsEachRecordsTagWhenAnIndexEntryIsBroken()
+        UploadHerd(2)
+        Dim indexFile As String = CDb.get_filename_db_index(drive, 2)
+        Dim index() As Byte = File.ReadAllBytes(indexFile)
+        index(0) = index(0) Xor CByte(1)
+        File.WriteAllBytes(indexFile, index)
+
+        Dim rows As DataRowCollection = read_database(drive, 2).DataTable.Rows
+        Assert.Equal("0000000000000000000000", rows(0)(0))
+        Assert.Equal("1000000982000123456790", rows(1)(0))
     End Sub
 
     <Fact>

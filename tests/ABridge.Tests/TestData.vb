@@ -9,7 +9,7 @@ Friend Module TestData
 
     Friend Const HerdCsv As String =
         "EID,Name:10:E:S,Alarm::E:A,Weight:6:E:N:2" & vbCrLf &
-        "982000123456789,Bella,3,450" & vbCrLf &
+        "982000123456789,Bella,-3,450" & vbCrLf &
         ",Nobody,1,1" & vbCrLf &
         "982000123456790,""Di """"D"""", Jr"",70000,512" & vbCrLf
 

@@ -134,10 +134,11 @@ Public Class WindowTests
 
     <Fact>
     Public Sub ImportedDatabaseShowsInTheGridAndCopiesAsItsCsv()
-        Dim herd As abDataBase = abDataBase.LoadDataBaseFromCSV(WriteFile(NewFolder(), "herd.csv", HerdCsv))
+        ' The last row is short: its alarm and weight cells hold DBNull.
+        Dim herd As abDataBase = abDataBase.LoadDataBaseFromCSV(WriteFile(NewFolder(), "herd.csv", HerdCsv & "982000123456791,Short"))
         Using form As Form1 = ShowMainWindow()
             form.UcDataTable1.DataBase = herd
-            Assert.Equal("herd - 3 datasets", form.UcDataTable1.LabelStatus.Text)
+            Assert.Equal("herd - 4 datasets", form.UcDataTable1.LabelStatus.Text)
             Assert.Equal(DataBaseToCsv(herd, ","), DataGridToCsv(form.UcDataTable1.DataGridView1, ","))
         End Using
     End Sub
@@ -177,6 +178,24 @@ Public Class WindowTests
                       Return DialogResult.OK
                   End Function)
         Assert.StartsWith("card full|System.InvalidOperationException: card full", shown)
+
+        ' The message box of the details: Mono draws its text and keeps it in msgbox_text.
+        RunAsUser(Sub() show_exception_ex(New InvalidOperationException("card full")),
+                  Function(dialog)
+                      shown = CStr(dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog))
+                      Return DialogResult.OK
+                  End Function)
+        Assert.StartsWith("System.InvalidOperationException: card full", shown)
+    End Sub
+
+    <Fact>
+    Public Sub LogWithoutBoxDoesNothing()
+        Call New CLog(Nothing).Log("nowhere")
+    End Sub
+
+    <Fact>
+    Public Sub MessageRecordOfThePumpHasTheNativeSize()
+        Assert.Equal(If(IntPtr.Size = 8, 48, 28), Runtime.InteropServices.Marshal.SizeOf(GetType(modAPI.MSG)))
     End Sub
 
 End Class
