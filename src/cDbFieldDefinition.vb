@@ -216,19 +216,13 @@ Public Structure db_field_definition_t
         Dim sb As New StringBuilder
         sb.Append(Me.FieldName)
         sb.Append(":")
-        Dim flagForLen0 As Boolean
         ' Types 21 and 51 always have a stored length of 2 forced by parsing, so the length is
         ' left out and its slot stays empty, as in Alarm::E:21.
         Select Case Me.FieldType
             Case 21, 51
-                flagForLen0 = True
             Case Else
-                flagForLen0 = False
+                sb.Append(Me.FieldLen.ToString())
         End Select
-        If flagForLen0 Then
-        Else
-            sb.Append(Me.FieldLen.ToString())
-        End If
 
         sb.Append(":")
         ' E is written before H; the parser looks for each letter anywhere in the token, so their
@@ -238,19 +232,13 @@ Public Structure db_field_definition_t
 
         sb.Append(":")
         sb.Append(Me.FieldType.ToString())
-        Dim flagForFieldTypeNVS As Boolean
         ' Same set of types as the decimal rule in string2DbFieldDefinition, so decimals are
         ' written exactly where the parser reads them.
         Select Case Me.FieldType
             Case 2, 51, 52, 53
-                flagForFieldTypeNVS = True
-            Case Else
-                flagForFieldTypeNVS = False
+                sb.Append(":")
+                sb.Append(Me.FieldDec.ToString())
         End Select
-        If flagForFieldTypeNVS Then
-            sb.Append(":")
-            sb.Append(Me.FieldDec.ToString())
-        End If
         Return sb.ToString()
     End Function
     ''' <summary>
@@ -324,22 +312,16 @@ Public Structure db_field_definition_t
             Me.m_db_field_definition.fieldType = iFieldType
         End If
         fieldType = Me.m_db_field_definition.fieldType
-        Dim flagForFieldTypeNVS As Boolean
         ' Decimals are read only for types 2, 51, 52 and 53 and masked to 8 bits; other types keep
         ' dec at 0 on a freshly built definition.
         Select Case fieldType
             Case 2, 51, 52, 53
-                flagForFieldTypeNVS = True
-            Case Else
-                flagForFieldTypeNVS = False
+                ' decimals
+                If sTokens.Length > 4 Then
+                    Dim idec As Integer = Val(sTokens(4))
+                    Me.m_db_field_definition.dec = idec And &HFF
+                End If
         End Select
-        If flagForFieldTypeNVS Then
-            ' decimals
-            If sTokens.Length > 4 Then
-                Dim idec As Integer = Val(sTokens(4))
-                Me.m_db_field_definition.dec = idec And &HFF
-            End If
-        End If
         ' This runs after length parsing so that the 2-byte length for types 21 and 51 overrides
         ' any length given, matching the 2-byte number CDbFieldInRecord writes for them.
         Select Case Me.m_db_field_definition.fieldType

@@ -27,23 +27,17 @@ Friend Class CDbFieldInRecord
         list.Add(0)   ' crc 16 msb
         list.Add(Me.m_flags)
         Dim uint16Value As UInt16
-        Dim flagForText As Boolean
         Select Case Me.m_defFieldType
             Case 21, 51
-                flagForText = True
+                ' Types 21 and 51 store the text as a number in 2 big-endian bytes, keeping the low
+                ' 16 bits: 300 becomes 01 2C and 70000 becomes 11 70; non-numeric text gives 0.
+                uint16Value = Val(Me.m_text) And &HFFFF&
+                list.AddRange(CConvert.uint16_to_bytes_be(uint16Value))
             Case Else
-                flagForText = False
+                ' Other types write the text sized by the column length taken from the header,
+                ' with 0 passed as filler.
+                list.AddRange(CConvert.stringToByteArray(Me.m_text, Me.m_defFieldLen, 0))
         End Select
-        If flagForText Then
-            ' Types 21 and 51 store the text as a number in 2 big-endian bytes, keeping the low 16
-            ' bits: 300 becomes 01 2C and 70000 becomes 11 70; non-numeric text gives 0.
-            uint16Value = Val(Me.m_text) And &HFFFF&
-            list.AddRange(CConvert.uint16_to_bytes_be(uint16Value))
-        Else
-            ' Other types write the text sized by the column length taken from the header, with 0
-            ' passed as filler.
-            list.AddRange(CConvert.stringToByteArray(Me.m_text, Me.m_defFieldLen, 0))
-        End If
         Dim arr = list.ToArray
         setCrc16Left(arr)
         Return arr
@@ -58,24 +52,18 @@ Friend Class CDbFieldInRecord
         ' fewer leave the text unchanged.
         If byteArray.Length > 2 Then Me.m_flags = byteArray(2)
         If byteArray.Length > 3 Then
-            Dim flagForByteArray2Uint16 As Boolean
             Select Case Me.m_defFieldType
                 Case 21, 51
-                    flagForByteArray2Uint16 = True
+                    ' Numeric types turn the big-endian value back into text; type 21 is signed,
+                    ' so FF FF reads as -1.
+                    If Me.m_defFieldType = 21 Then
+                        Me.m_text = CConvert.bytes_2_to_int16_be(byteArray, 3)
+                    Else
+                        Me.m_text = CConvert.bytes_2_to_uint16_be(byteArray, 3)
+                    End If
                 Case Else
-                    flagForByteArray2Uint16 = False
+                    Me.m_text = CConvert.byteArrayToString(byteArray, 3)
             End Select
-            If flagForByteArray2Uint16 Then
-                ' Numeric types turn the big-endian value back into text; type 21 is signed, so
-                ' FF FF reads as -1.
-                If Me.m_defFieldType = 21 Then
-                    Me.m_text = CConvert.bytes_2_to_int16_be(byteArray, 3)
-                Else
-                    Me.m_text = CConvert.bytes_2_to_uint16_be(byteArray, 3)
-                End If
-            Else
-                Me.m_text = CConvert.byteArrayToString(byteArray, 3)
-            End If
         End If
     End Sub
     ''' <summary>
