@@ -371,7 +371,7 @@ Class CDbRecord
 
         If fieldIndex < 0 Then Return False
         ' Fixed cap: only indices 0 to 49 are usable even if the header declares more fields.
-        If fieldIndex > 49 Then Return False
+        If fieldIndex > CDb.MAX_FIELD_INDEX_IN_DB Then Return False
         If fieldIndex >= m_db_header.getNumFields Then Return False
 
         Return True

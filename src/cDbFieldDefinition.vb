@@ -219,7 +219,7 @@ Public Structure db_field_definition_t
         ' Types 21 and 51 always have a stored length of 2 forced by parsing, so the length is
         ' left out and its slot stays empty, as in Alarm::E:21.
         Select Case Me.FieldType
-            Case 21, 51
+            Case CDb.FIELDTYPES.DBFTYP_ALERTNO, CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_INDEX
             Case Else
                 sb.Append(Me.FieldLen.ToString())
         End Select
@@ -235,7 +235,8 @@ Public Structure db_field_definition_t
         ' Same set of types as the decimal rule in string2DbFieldDefinition, so decimals are
         ' written exactly where the parser reads them.
         Select Case Me.FieldType
-            Case 2, 51, 52, 53
+            Case CDb.FIELDTYPES.DBFTYP_NUMERIC, CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_INDEX, _
+                 CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_STRING, CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_DOWNLOAD
                 sb.Append(":")
                 sb.Append(Me.FieldDec.ToString())
         End Select
@@ -305,17 +306,18 @@ Public Structure db_field_definition_t
             ' S, V, A so that a later match wins: N gives 2, S 3, V 9, A 21. A token with neither
             ' gives 0, and without a fourth token the type stays 0.
             Dim iFieldType As Integer = Val(sTokens(3))
-            If sTokens(3) Like "*N*" Then iFieldType = 2
-            If sTokens(3) Like "*S*" Then iFieldType = 3
-            If sTokens(3) Like "*V*" Then iFieldType = 9
-            If sTokens(3) Like "*A*" Then iFieldType = 21
+            If sTokens(3) Like "*N*" Then iFieldType = CDb.FIELDTYPES.DBFTYP_NUMERIC
+            If sTokens(3) Like "*S*" Then iFieldType = CDb.FIELDTYPES.DBFTYP_STRING
+            If sTokens(3) Like "*V*" Then iFieldType = CDb.FIELDTYPES.DBFTYP_VID
+            If sTokens(3) Like "*A*" Then iFieldType = CDb.FIELDTYPES.DBFTYP_ALERTNO
             Me.m_db_field_definition.fieldType = iFieldType
         End If
         fieldType = Me.m_db_field_definition.fieldType
         ' Decimals are read only for types 2, 51, 52 and 53 and masked to 8 bits; other types keep
         ' dec at 0 on a freshly built definition.
         Select Case fieldType
-            Case 2, 51, 52, 53
+            Case CDb.FIELDTYPES.DBFTYP_NUMERIC, CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_INDEX, _
+                 CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_STRING, CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_DOWNLOAD
                 ' decimals
                 If sTokens.Length > 4 Then
                     Dim idec As Integer = Val(sTokens(4))
@@ -325,9 +327,9 @@ Public Structure db_field_definition_t
         ' This runs after length parsing so that the 2-byte length for types 21 and 51 overrides
         ' any length given, matching the 2-byte number CDbFieldInRecord writes for them.
         Select Case Me.m_db_field_definition.fieldType
-            Case 21
+            Case CDb.FIELDTYPES.DBFTYP_ALERTNO
                 Me.m_db_field_definition.fieldLen = FIELDLEN_DBFIELD_ALARMNO
-            Case 51
+            Case CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_INDEX
                 Me.m_db_field_definition.fieldLen = FIELDLEN_DBFIELD_EXT_SELECTION_INDEX
         End Select
 

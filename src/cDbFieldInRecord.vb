@@ -28,7 +28,7 @@ Friend Class CDbFieldInRecord
         list.Add(Me.m_flags)
         Dim uint16Value As UInt16
         Select Case Me.m_defFieldType
-            Case 21, 51
+            Case CDb.FIELDTYPES.DBFTYP_ALERTNO, CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_INDEX
                 ' Types 21 and 51 store the text as a number in 2 big-endian bytes, keeping the low
                 ' 16 bits: 300 becomes 01 2C and 70000 becomes 11 70; non-numeric text gives 0.
                 uint16Value = Val(Me.m_text) And &HFFFF&
@@ -53,10 +53,10 @@ Friend Class CDbFieldInRecord
         If byteArray.Length > 2 Then Me.m_flags = byteArray(2)
         If byteArray.Length > 3 Then
             Select Case Me.m_defFieldType
-                Case 21, 51
+                Case CDb.FIELDTYPES.DBFTYP_ALERTNO, CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_INDEX
                     ' Numeric types turn the big-endian value back into text; type 21 is signed,
                     ' so FF FF reads as -1.
-                    If Me.m_defFieldType = 21 Then
+                    If Me.m_defFieldType = CDb.FIELDTYPES.DBFTYP_ALERTNO Then
                         Me.m_text = CConvert.bytes_2_to_int16_be(byteArray, 3)
                     Else
                         Me.m_text = CConvert.bytes_2_to_uint16_be(byteArray, 3)

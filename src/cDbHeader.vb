@@ -135,10 +135,10 @@ Public Structure db_header_t
         ' same 334 bytes as get_size; all column entries start at zero, which marks a column as
         ' undefined.
         Me.m_dbHeader = New db_header_t
-        Me.m_dbHeader.fieldOffsets = New UInt16((50 - 1)) {}
-        Me.m_dbHeader.fieldSizes = New Byte((50 - 1)) {}
-        Me.m_dbHeader.fieldFlags = New Byte((50 - 1)) {}
-        Me.m_dbHeader.fieldTypes = New Byte((50 - 1)) {}
+        Me.m_dbHeader.fieldOffsets = New UInt16(CDb.MAX_FIELD_INDEX_IN_DB) {}
+        Me.m_dbHeader.fieldSizes = New Byte(CDb.MAX_FIELD_INDEX_IN_DB) {}
+        Me.m_dbHeader.fieldFlags = New Byte(CDb.MAX_FIELD_INDEX_IN_DB) {}
+        Me.m_dbHeader.fieldTypes = New Byte(CDb.MAX_FIELD_INDEX_IN_DB) {}
         Me.m_dbHeader.dbName = New Byte(21 - 1) {}
         Me.m_dbHeader.reserve = New Byte((39 - 1)) {}
 
@@ -187,7 +187,7 @@ Public Structure db_header_t
     Public Function getFieldLength(fieldIndex As Integer) As Byte
         ' Indexes outside 0 to 49 return 0, the same value an unregistered column has.
         If fieldIndex < 0 Then Return 0
-        If fieldIndex > 49 Then Return 0
+        If fieldIndex > CDb.MAX_FIELD_INDEX_IN_DB Then Return 0
         Return Me.m_dbHeader.fieldSizes(fieldIndex)
     End Function
     ''' <summary>
@@ -200,7 +200,7 @@ Public Structure db_header_t
         ' Offsets count from the start of a record and include its 2 leading bytes, so the first
         ' column is at 2.
         If fieldIndex < 0 Then Return 0
-        If fieldIndex > 49 Then Return 0
+        If fieldIndex > CDb.MAX_FIELD_INDEX_IN_DB Then Return 0
         Return Me.m_dbHeader.fieldOffsets(fieldIndex)
     End Function
     ''' <summary>
@@ -212,7 +212,7 @@ Public Structure db_header_t
     Public Function getFieldType(fieldIndex As Integer) As Byte
         ' Out-of-range indexes give type 0, as for an undefined column.
         If fieldIndex < 0 Then Return 0
-        If fieldIndex > 49 Then Return 0
+        If fieldIndex > CDb.MAX_FIELD_INDEX_IN_DB Then Return 0
         Return Me.m_dbHeader.fieldTypes(fieldIndex)
     End Function
     ''' <summary>
@@ -314,9 +314,9 @@ Public Structure db_header_t
         ' field, stored one-based so that 0 means none: a column at index 3 is stored as 4, and
         ' later columns of the same type do not replace it.
         Select Case fieldType
-            Case 21
+            Case CDb.FIELDTYPES.DBFTYP_ALERTNO
                 If Me.m_dbHeader.fieldNumber_ALERTNO = 0 Then Me.m_dbHeader.fieldNumber_ALERTNO = fieldIndex + 1
-            Case 9
+            Case CDb.FIELDTYPES.DBFTYP_VID
                 If Me.m_dbHeader.fieldNumber_VID = 0 Then Me.m_dbHeader.fieldNumber_VID = fieldIndex + 1
         End Select
         ' Recomputed on every registration, so columns may be registered in any order; the layout
@@ -343,7 +343,7 @@ Public Structure db_header_t
         Next idx
         Me.m_dbHeader.recordLen = offsetTotal
         ' The maximum dataset count is always set to 10000 here.
-        Me.m_dbHeader.maxDatasets = 10000
+        Me.m_dbHeader.maxDatasets = CDb.MAX_DATASETS_in_DB
         ' Assigning replaces the whole status byte, so a headerSaved bit set earlier is cleared.
         Me.m_dbHeader.db_header_status_flags_t = dbHeaderStatusFlags.allFieldsDefined
         Return True

@@ -232,7 +232,7 @@ Module modCommandMode
         If My.Application.CommandLineArgs.Count = 0 Then
             showSyntaxForm = New FormShowSyntax
             showSyntaxForm.ShowDialog()
-            commandInterpreter = -10
+            commandInterpreter = ERR_CODE.NO_ARGUMENTS
             Exit Function
         End If
 
@@ -330,7 +330,7 @@ Module modCommandMode
                     ' Any argument not matched above stops processing with -11. This includes a
                     ' plain word not consumed as a filename and the ral and wal switches.
                     abTrace.WriteLineWarning("unknown argument ""{0}""", strCurrentArgument)
-                    currentRetCode = -11
+                    currentRetCode = ERR_CODE.UNKNOWN_PARAMETER
 
             End Select
 
@@ -424,13 +424,13 @@ Module modCommandMode
         ' -- file to read from
         If fileCSV.Length < 1 Then
             abTrace.WriteLineWarning("missing parameter (expected filename)")
-            Return -13
+            Return ERR_CODE.MISSING_PARAMETER
         End If
 
         ' -- does file exist
         If Not File.Exists(fileCSV) Then
             abTrace.WriteLineError("input file not found ""{0}""", fileCSV)
-            Return -22
+            Return ERR_CODE.FILE_NOT_FOUND
         End If
 
         ' -- read database
@@ -439,10 +439,10 @@ Module modCommandMode
             myDatabase = abDataBase.LoadDataBaseFromCSV(fileCSV)
         Catch ex As InvalidDataException
             abTrace.WriteLineError(ex.Message)
-            Return -32
+            Return ERR_CODE.INVALID_DATA
         Catch ex As Exception
             abTrace.WriteLineError(ex.Message)
-            Return -23
+            Return ERR_CODE.FAILED_TO_READ_FILE
         End Try
 
         Try
@@ -470,7 +470,7 @@ Module modCommandMode
             ' not ready gives -20.
             If Not myReader.isDriveReady Then
                 abTrace.WriteLineError("reader drive not ready")
-                Return -20
+                Return ERR_CODE.DRIVE_NOT_FOUND
             End If
 
             ' -- write database to reader
@@ -479,7 +479,7 @@ Module modCommandMode
         Catch ex As Exception
             ' Any exception while creating the reader, switching or writing maps to -26.
             abTrace.WriteLineError(ex.Message)
-            Return -26
+            Return ERR_CODE.FAILED_TO_WRITE_FILE
         End Try
 
         abTrace.WriteLineInfo("database uploaded successfully")
@@ -549,7 +549,7 @@ Module modCommandMode
 
             If Not myReader.isDriveReady Then
                 abTrace.WriteLineError("reader drive not ready")
-                Return -20
+                Return ERR_CODE.DRIVE_NOT_FOUND
             End If
 
             ' -- read database from reader
@@ -560,17 +560,17 @@ Module modCommandMode
             abTrace.WriteLineError(ex.Message)
             ' CrcException is caught ahead of the general handler so CRC failures get their own
             ' code.
-            Return -31
+            Return ERR_CODE.CRC_FAILURE
 
         Catch ex As FileNotFoundException
             ' -- file not found (should not happen)
             abTrace.WriteLineError(ex.Message)
-            Return -22
+            Return ERR_CODE.FILE_NOT_FOUND
 
         Catch ex As Exception
             ' -- other error
             abTrace.WriteLineError(ex.Message)
-            Return -23
+            Return ERR_CODE.FAILED_TO_READ_FILE
 
         End Try
 
@@ -582,7 +582,7 @@ Module modCommandMode
 
         Catch ex As Exception
             abTrace.WriteLineError(ex.Message)
-            Return -26
+            Return ERR_CODE.FAILED_TO_WRITE_FILE
 
         End Try
 
@@ -715,14 +715,14 @@ Module modCommandMode
         ' -- in range ?
         If nextIndex >= My.Application.CommandLineArgs.Count Then
             abTrace.WriteLineWarning("missing parameter (filename expected)")
-            Return -13
+            Return ERR_CODE.MISSING_PARAMETER
         End If
 
         ' -- get filename, must not be an option
         fileNameString = My.Application.CommandLineArgs.Item(nextIndex)
         If isValidOption(fileNameString) Then
             abTrace.WriteLineWarning("invalid parameter: """ & fileNameString & """ (expected filename)")
-            Return -12
+            Return ERR_CODE.INVALID_PARAMETER
         End If
 
         workFileName = fileNameString
