@@ -34,7 +34,7 @@ Friend Class CCrc16
     ''' </summary>
     Public Function isCrcRightOk(ByVal byteArray() As Byte) As Boolean
         Dim crcRight As UShort = getCrcRight(byteArray)
-        Return (m_crc And &HFF) = byteArray(0) AndAlso ((m_crc >> 8) And &HFF) = byteArray(1)
+        Return (crcRight And &HFF) = byteArray(0) AndAlso (crcRight >> 8) = byteArray(1)
     End Function
 
     ''' <summary>
@@ -46,7 +46,6 @@ Friend Class CCrc16
 
     Private Sub CRC_init()
         m_crc = 0
-        m_crc = CInt(Crc() And &HFFFF)
     End Sub
 
     Private Sub CRC_byte(ByVal b As Byte)
@@ -54,7 +53,7 @@ Friend Class CCrc16
         For i As Integer = 1 To 8
             If (Crc() And 1) = 1 Then
                 m_crc = Crc() \ 2
-                m_crc = CInt(Crc() Xor &H8408)
+                m_crc = Crc() Xor &H8408
             Else
                 m_crc = m_crc \ 2
             End If

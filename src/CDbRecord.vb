@@ -191,7 +191,6 @@ Class CDbRecord
         Dim fieldLength As Byte
         Dim fieldType As DbFieldType
         Dim fieldOffset As Integer
-        Dim val As UInt16
         Dim s As String = String.Empty
 
         If m_db_header Is Nothing Then Return s
@@ -224,8 +223,7 @@ Class CDbRecord
             Case DbFieldType.FieldInt16
                 s = CStr(CConvert.bytes_2_to_int16_be(fieldValueBytes, 0))
             Case DbFieldType.FieldUint16
-                val = CConvert.bytes_2_to_uint16_be(fieldValueBytes)
-                s = CStr(val)
+                s = CStr(CConvert.bytes_2_to_uint16_be(fieldValueBytes))
 
             Case Else
                 s = CConvert.byteArrayToString(fieldValueBytes)
@@ -254,7 +252,6 @@ Class CDbRecord
     ''' returning empty if its stored CRC does not check.
     ''' </summary>
     Public Function getFieldText2(ByVal fieldIndex As Integer) As String
-        Dim val As UInt16
         Dim s As String = String.Empty
 
         If Me.m_db_header Is Nothing Then Return s
@@ -266,8 +263,7 @@ Class CDbRecord
             Case DbFieldType.FieldInt16
                 s = CStr(CConvert.bytes_2_to_int16_be(m_fields(fieldIndex).contents, 0))
             Case DbFieldType.FieldUint16
-                val = CConvert.bytes_2_to_uint16_be(m_fields(fieldIndex).contents)
-                s = CStr(val)
+                s = CStr(CConvert.bytes_2_to_uint16_be(m_fields(fieldIndex).contents))
 
             Case Else
                 s = CConvert.byteArrayToString(m_fields(fieldIndex).contents)
@@ -278,7 +274,6 @@ Class CDbRecord
 
     Public Function setFieldFrombyteArray(ByVal fieldIndex As Integer, ByVal fieldBytes() As Byte) As Boolean
         Dim fieldLength As Byte
-        Dim fieldType As DbFieldType
 
         If Me.m_db_header Is Nothing Then Return False
         If Not is_valid_field_index(fieldIndex) Then Return False
@@ -286,7 +281,6 @@ Class CDbRecord
         fieldLength = m_db_header.getFieldLength(fieldIndex)
         If fieldLength < 1 Then Return False
 
-        fieldType = m_db_header.getFieldType(fieldIndex)
         ' The field is stored even if its CRC is bad; only the return value reports the check.
         m_fields(fieldIndex) = byteArrayTo_db_field_t(fieldBytes)
 
@@ -353,10 +347,10 @@ Class CDbRecord
     Public Function getFieldsAsStringArray() As String()
         ' VB sizes the array by its upper bound, so 3 fields give 4 strings: the formatted tag
         ' number, then fields 0 to 2.
-        Dim strarray(CInt(m_db_header.getNumFields)) As String
+        Dim strarray(m_db_header.getNumFields) As String
 
         strarray(0) = formatEID(TagNumber64)
-        For i As Integer = 1 To CInt(m_db_header.getNumFields)
+        For i As Integer = 1 To m_db_header.getNumFields
             strarray(i) = getFieldText(i - 1)
         Next i
         Return strarray

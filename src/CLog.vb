@@ -11,7 +11,7 @@ Friend Class CLog
 
     Private m_text As RichTextBox
     Private m_backColor = SystemColors.Window
-    Private m_foreColor As Object = SystemColors.WindowText
+    Private m_foreColor As Color = SystemColors.WindowText
 
     Public Property LogDestination() As RichTextBox
         Get
@@ -47,7 +47,7 @@ Friend Class CLog
     End Sub
 
     Public Sub Log(ByVal str As String)
-        Log(str, CType(m_foreColor, Color))
+        Log(str, m_foreColor)
     End Sub
 
     Public Sub LogWarning(ByVal str As String)

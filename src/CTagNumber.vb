@@ -111,7 +111,7 @@ Friend Class CTagNumber
             ' strings that contain other characters reach this case, and they are parsed as
             ' hexadecimal.
             Case strTagnumber.Length = 16 'HEX string is still 16 characters
-                Return CBool(convert_str_hex_to_tagNumber64(strTagnumber))
+                Return convert_str_hex_to_tagNumber64(strTagnumber)
             Case Else
                 ' The fallback pulls up to two runs of digits out of free-form text.
                 Return convert_str_something_to_tagNumber64(strTagnumber) 'other string, like 3 digits, space, 12 digits or 15 digits no space etc
@@ -295,7 +295,7 @@ Friend Class CTagNumber
     'strtag doesnt necessarily need to be 16 characters long. This code is used by both classes and
     'we only send a number of characters to the serial port. This number might vary depending on the
     'setting of the command set. Default is 20 characters.
-    Private Function convert_str_hex_to_tagNumber64(ByVal strHex As String) As Object
+    Private Function convert_str_hex_to_tagNumber64(ByVal strHex As String) As Boolean
         ' A string that is not valid hex turns into 0. The decoding below then gives all-zero
         ' fields.
         m_tagNumber64 = strHexToInt64(strHex)
@@ -314,11 +314,11 @@ Friend Class CTagNumber
         m_animalFlag = (m_advancedIsoBits And 32768) <> 0
         ' Bits 12-14 of the advanced bits are tag bits 60-62. For advanced bits 0x9000 this
         ' gives (0x9000 >> 12) And 7 = 1.
-        m_retaggingCounter = (CInt(m_advancedIsoBits)) >> 12 And 7
+        m_retaggingCounter = m_advancedIsoBits >> 12 And 7
         ' Species uses five bits, 7-11 of the advanced field, so values run from 0 to 31.
-        m_speciesCode = (CInt(m_advancedIsoBits)) >> 7 And 31
+        m_speciesCode = m_advancedIsoBits >> 7 And 31
         ' The reserved zone is bits 1-6, so values run from 0 to 63.
-        m_reservedZone = (CInt(m_advancedIsoBits)) >> 1 And 63
+        m_reservedZone = m_advancedIsoBits >> 1 And 63
         ' The lowest advanced bit is tag bit 48, the data block flag.
         m_dataBlockPresent = (m_advancedIsoBits And 1) <> 0
 
@@ -329,7 +329,7 @@ Friend Class CTagNumber
     '****************************************************************************
     'convert str iso tag to tagNumber64
     Private Function convert_str_iso24631_to_tagNumber64(ByVal strIso24631 As String) As Boolean
-        Dim x As New ULong
+        Dim x As ULong
         ' The tag is cleared before the fields are ORed in, so no bits from an earlier value
         ' remain.
         m_tagNumber64 = 0
@@ -482,7 +482,7 @@ Friend Class CTagNumber
         m_tagNumber64 = m_tagNumber64 Or (x << 52)
 
         ' The 16-digit remainder is clamped to 2^52 - 1 so it can't overlap the prefix bits.
-        x = _max((strTagnumber.Substring(5, 16)), 4503599627370495)
+        x = _max(strTagnumber.Substring(5, 16), 4503599627370495)
         m_tagNumber64 = m_tagNumber64 Or x
 
         Return True
@@ -627,7 +627,7 @@ Friend Class CTagNumber
                 m_tagNumber64 <<= 38
                 If tokens.Item(1).Length > 12 Then tokens.Item(1) = tokens.Item(1).Substring(0, 12)
                 ' The second token, cut to 12 digits, fills the national ID bits.
-                m_tagNumber64 = CULng(m_tagNumber64 Or CULng(Val(tokens.Item(1))))
+                m_tagNumber64 = m_tagNumber64 Or CULng(Val(tokens.Item(1)))
             End If
         End If
 
@@ -676,9 +676,9 @@ Friend Class CTagNumber
         m_animalFlag = (m_advancedIsoBits And 32768) <> 0
         ' Uses the same bit layout as the hex decoder: counter in bits 12-14, species in 7-11,
         ' reserved zone in 1-6 and data block in bit 0.
-        m_retaggingCounter = (CInt(m_advancedIsoBits)) >> 12 And 7
-        m_speciesCode = (CInt(m_advancedIsoBits)) >> 7 And 31
-        m_reservedZone = (CInt(m_advancedIsoBits)) >> 1 And 63
+        m_retaggingCounter = m_advancedIsoBits >> 12 And 7
+        m_speciesCode = m_advancedIsoBits >> 7 And 31
+        m_reservedZone = m_advancedIsoBits >> 1 And 63
         m_dataBlockPresent = (m_advancedIsoBits And 1) <> 0
     End Sub
 End Class

@@ -125,9 +125,8 @@ Public Class abReader
         If Not Me.isDriveReady Then
             If (abTrace.IsLogLevelWarning()) Then abTrace.WriteLineWarning("drive not ready")
         Else
-            Dim result As Boolean
             ' The drive name comes from a second lookup made after the readiness check.
-            result = CRemovableDrive.EjectDrive(GetDriveName())
+            CRemovableDrive.EjectDrive(GetDriveName())
         End If
     End Sub
 

@@ -187,7 +187,7 @@ Public Structure db_field_definition_t
     ''' <remarks></remarks>
     Public Property FieldFlags() As UInt16
         Get
-            Return (CByte(m_db_field_definition.flags8 << &H0) Or (CUShort(m_db_field_definition.flags8_1) << 8))
+            Return m_db_field_definition.flags8 Or (CUShort(m_db_field_definition.flags8_1) << 8)
         End Get
         Set(ByVal Value As UInt16)
             ' The low byte goes to flags8, as in string2DbFieldDefinition, and reaches the header.
@@ -283,7 +283,6 @@ Public Structure db_field_definition_t
         Dim sTokens() As String = str.Split(sepchars)
 
         Me.m_db_field_definition.fieldNumber = fieldNumber
-        Dim fieldType As Byte
         If sTokens.Length > 0 Then Me.m_db_field_definition.fieldName = sTokens(0)
         ' Length defaults to 20 when absent and is capped at 20; a non-numeric or negative token
         ' gives 0, which the header later treats as an undefined column in updateDbHeader.
@@ -312,10 +311,9 @@ Public Structure db_field_definition_t
             If sTokens(3) Like "*A*" Then iFieldType = CDb.FIELDTYPES.DBFTYP_ALERTNO
             Me.m_db_field_definition.fieldType = iFieldType
         End If
-        fieldType = Me.m_db_field_definition.fieldType
         ' Decimals are read only for types 2, 51, 52 and 53 and masked to 8 bits; other types keep
         ' dec at 0 on a freshly built definition.
-        Select Case fieldType
+        Select Case Me.m_db_field_definition.fieldType
             Case CDb.FIELDTYPES.DBFTYP_NUMERIC, CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_INDEX, _
                  CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_STRING, CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_DOWNLOAD
                 ' decimals
@@ -365,8 +363,7 @@ Public Structure db_field_definition_t
         If byteArray.Length <> get_size() Then Return False   ' array length wrong
         If Not isCrc16RightOk(byteArray) Then Return False    ' crc not ok ..
 
-        Dim objFieldDef As Object = modRawSerialize.RawDeserialize(byteArray, GetType(db_field_definition_t))
-        Me.m_db_field_definition = objFieldDef
+        Me.m_db_field_definition = modRawSerialize.RawDeserialize(byteArray, GetType(db_field_definition_t))
         Return True
     End Function
 

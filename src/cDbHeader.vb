@@ -175,7 +175,7 @@ Public Structure db_header_t
     ''' </summary>
     ''' <returns>The number of fields.</returns>
     ''' <remarks></remarks>
-    Public Function getNumFields()
+    Public Function getNumFields() As Integer
         Return Me.m_dbHeader.numFields
     End Function
     ''' <summary>

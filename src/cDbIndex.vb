@@ -106,8 +106,7 @@ Friend Class CDbIndex
 
         ' Only after both checks pass is the stored key replaced; on failure the previous key
         ' stays as it was.
-        Dim objDbRecordKey As Object = modRawSerialize.RawDeserialize(byteArray, GetType(db_dataset_key_t))
-        Me.m_key = objDbRecordKey
+        Me.m_key = modRawSerialize.RawDeserialize(byteArray, GetType(db_dataset_key_t))
         Return True
     End Function
 

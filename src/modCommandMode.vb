@@ -239,7 +239,7 @@ Module modCommandMode
         ' -- for all arguments
         For currentIndex = 0 To My.Application.CommandLineArgs.Count - 1
             ' -- remember current argument
-            strCurrentArgument = My.Application.CommandLineArgs.Item(CInt(currentIndex))
+            strCurrentArgument = My.Application.CommandLineArgs.Item(currentIndex)
 
             Select Case True
                 Case isOption(strCurrentArgument, eidOptions)
@@ -258,15 +258,15 @@ Module modCommandMode
                     ' Each redirection overwrites currentRetCode, so the check after this loop
                     ' sees the code of the last redirection argument. The ERR_CODE value is
                     ' converted to its integer.
-                    currentRetCode = CInt(setRedirection(currentIndex, False))
+                    currentRetCode = setRedirection(currentIndex, False)
 
                 ' > and >> are matched literally, without a - or / prefix, and the next argument
                 ' is taken as the target file.
                 Case strCurrentArgument = ">"
-                    currentRetCode = CInt(setRedirection(currentIndex, False))
+                    currentRetCode = setRedirection(currentIndex, False)
 
                 Case strCurrentArgument = ">>"
-                    currentRetCode = CInt(setRedirection(currentIndex, True))
+                    currentRetCode = setRedirection(currentIndex, True)
 
             End Select
 
@@ -291,7 +291,7 @@ Module modCommandMode
             Dim backupIndex As Integer = currentIndex
 
             ' -- remember current argument
-            strCurrentArgument = My.Application.CommandLineArgs.Item(CInt(currentIndex))
+            strCurrentArgument = My.Application.CommandLineArgs.Item(currentIndex)
 
             Select Case True
                 Case isOption(strCurrentArgument, eidOptions)
@@ -398,7 +398,7 @@ Module modCommandMode
         dbnumber = getDbNumber(optionIndex)
 
         ' -- write database
-        retCode = writeDb(getDbNumber(optionIndex), workFileName)
+        retCode = writeDb(dbnumber, workFileName)
         If retCode <> 0 Then
             ' return on error
             Return retCode
@@ -507,7 +507,7 @@ Module modCommandMode
         dbnumber = getDbNumber(optionIndex)
 
         ' -- write database
-        retCode = readDb(getDbNumber(optionIndex), workFileName)
+        retCode = readDb(dbnumber, workFileName)
         If retCode <> 0 Then
             ' return on error
             Return retCode

@@ -9,7 +9,6 @@ Module modCrc16
         Dim crc16Object As New CCrc16
 
         crc16Object.setCrcLeft(byteArray)
-        crc16Object = Nothing
 
     End Sub
     ''' <summary>

@@ -17,7 +17,6 @@ Module modDataBaseRead
         Dim numberOfFields As Integer
         Dim numberOfRecords As Integer
         Dim numberOfTags As Integer
-        Dim tmp_objectValue As Object
 
         Dim recordTable As DataTable
 
@@ -43,10 +42,9 @@ Module modDataBaseRead
         ' -- read database header from database header file
         db.ReadDbHeader()
         ' -- and replace header
-        tmp_objectValue = modRawSerialize.RawDeserialize(db.DbHeader, GetType(CDbHeader.db_header_t))
         ' The raw header bytes are mapped onto db_header_t and wrapped. A failed header CRC throws
         ' CrcException before the fields file is read.
-        dbHeader = New CDbHeader(CType(tmp_objectValue, CDbHeader.db_header_t))
+        dbHeader = New CDbHeader(CType(modRawSerialize.RawDeserialize(db.DbHeader, GetType(CDbHeader.db_header_t)), CDbHeader.db_header_t))
         If Not dbHeader.isCrcOk Then
             Throw New modException.CrcException("CRC error in " & db.get_filename_db_header())
         End If
@@ -126,7 +124,7 @@ Module modDataBaseRead
             ' makes the tagDefinitions lookup above throw outside this Try. A row that does not
             ' fit the columns is shown in a message box and skipped, and the loop continues.
             Try
-                newRow.ItemArray = CType(dbRecord.getFieldsAsStringArray(), Object())
+                newRow.ItemArray = dbRecord.getFieldsAsStringArray()
                 recordTable.Rows.Add(newRow)
             Catch ex As Exception
                 MsgBox(ex.Message)
