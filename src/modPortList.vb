@@ -115,7 +115,6 @@ Module modPortList
     ''' failure throws.
     ''' </summary>
     Private Function GetSetupRegSetting(ByVal hDevInfo As IntPtr, ByVal DID As SP_DEVINFO_DATA, ByVal RegSetting As Integer) As String
-        Dim oklength As Boolean = False
         Dim okdataRegSetting As Boolean = False
         Dim returnvalue As String = ""
         Dim buffer As String = ""
@@ -182,16 +181,13 @@ Module modPortList
         Dim regkeynt As Long
         Dim result As Long
         Dim DeviceInfoData As SP_DEVINFO_DATA
-        Dim portName As String
         Dim buffer As String
         Dim bufferSize As Long
         Dim typ As Long
-        Dim devicePath As String
         Dim comPorts As New ArrayList
-        Dim foo As String = ""
         Dim retValNt As Boolean
+        Dim DevicePortName As String
         Dim DeviceFriendlyName As String
-        Dim DeviceSerialNumber As String
         Dim hDevInfo As IntPtr
 
         On Error GoTo errHandler
@@ -217,8 +213,8 @@ Module modPortList
         ' enumerate device by index
         deviceIndex = 0
         Do
-            DeviceSerialNumber = ""
             DeviceFriendlyName = ""
+            DevicePortName = ""
 
             ' enumerate devices.
             retValNt = SetupDiEnumDeviceInfo(hDevInfo, deviceIndex, DeviceInfoData)
@@ -227,9 +223,9 @@ Module modPortList
             If retValNt = False Then Exit Do
 
             '
-            ' retrieve serialNumber
+            ' retrieve the friendly name
             '
-            DeviceSerialNumber = GetSetupRegSetting(hDevInfo, DeviceInfoData, DEVICEPROPERTYINDEX.SPDRP_FRIENDLYNAME)
+            DeviceFriendlyName = GetSetupRegSetting(hDevInfo, DeviceInfoData, DEVICEPROPERTYINDEX.SPDRP_FRIENDLYNAME)
 
             ' get the port name of the device from the registry key.
             regkeynt = SetupDiOpenDevRegKey(hDevInfo _
@@ -256,7 +252,7 @@ Module modPortList
                     Else                                        ' when using xp inf file, pName string is not endZero (total string length)
                         buffer = Left(buffer, bufferSize)
                     End If
-                    DeviceFriendlyName = buffer
+                    DevicePortName = buffer
 
                 End If
                 ' The key is closed whether or not the query succeeded.
@@ -264,13 +260,13 @@ Module modPortList
             End If
 
             ' add to array only if valid port name
-            If (DeviceSerialNumber <> "") And (DeviceFriendlyName <> "") Then
+            If (DeviceFriendlyName <> "") And (DevicePortName <> "") Then
                 ' After trimming, CompareMethod.Text makes the "COM" prefix check
                 ' case-insensitive, so "com5" is kept and "LPT1" is left out.
-                If StrComp(Left(Trim(DeviceFriendlyName), 3), "COM", CompareMethod.Text) = 0 Then
+                If StrComp(Left(Trim(DevicePortName), 3), "COM", CompareMethod.Text) = 0 Then
                     ' The port name read from PortName is passed first and the friendly-name
                     ' property second.
-                    comPorts.Add(New Comport(DeviceFriendlyName, DeviceSerialNumber))
+                    comPorts.Add(New Comport(DevicePortName, DeviceFriendlyName))
                 End If
             End If
 
