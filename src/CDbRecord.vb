@@ -332,9 +332,9 @@ Class CDbRecord
             ' A field with a bad CRC is still loaded; the check result is ignored here.
             setFieldFrombyteArray(iField, fieldBytes)
 
-            Dim record As New CDbFieldInRecord(m_db_header, iField)
-            record.set_Bin(fieldBytes)
-            Me.m_fieldsInRecord(iField) = record
+            Dim fieldInRecord As New CDbFieldInRecord(m_db_header, iField)
+            fieldInRecord.set_Bin(fieldBytes)
+            Me.m_fieldsInRecord(iField) = fieldInRecord
 
         Next iField
         Return True

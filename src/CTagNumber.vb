@@ -359,42 +359,42 @@ Friend Class CTagNumber
         'now get the individual fields converted to numbers and inserted into the tagNumber64
 
         'Assume that UFH and DFH is not contained in the str
-        x = _max(strIso24631.Substring(0, 1), 1)        'Animal Bit
-        ' The field is clamped to 1 by _max, so any non-zero digit sets the flag.
+        x = clampedValue(strIso24631.Substring(0, 1), 1)        'Animal Bit
+        ' The field is clamped to 1 by clampedValue, so any non-zero digit sets the flag.
         m_animalFlag = (x <> 0)
         ' The field is shifted into bit 63. Each field below is clamped to its own bit width
         ' before shifting, so it can't spill into its neighbour.
         m_tagNumber64 = m_tagNumber64 Or (x << 63)
 
         ' The counter is clamped to 7 to fit its 3 bits at 60-62. A digit of 9 is stored as 7.
-        x = _max(strIso24631.Substring(1, 1), 7)        'Retagging Counter
+        x = clampedValue(strIso24631.Substring(1, 1), 7)        'Retagging Counter
         m_retaggingCounter = CInt(x)
         m_tagNumber64 = m_tagNumber64 Or (x << 60)
 
         ' Two digits are clamped to 31 for the 5-bit species field at bit 55.
-        x = _max(strIso24631.Substring(2, 2), 31)       'Animal Species Code
+        x = clampedValue(strIso24631.Substring(2, 2), 31)       'Animal Species Code
         m_speciesCode = CInt(x)
         m_tagNumber64 = m_tagNumber64 Or (x << 55)
 
         ' Clamped to 63 for the 6-bit reserved zone at bit 49.
-        x = _max(strIso24631.Substring(4, 2), 63)       'Reserved Zone
+        x = clampedValue(strIso24631.Substring(4, 2), 63)       'Reserved Zone
         m_reservedZone = CInt(x)
         m_tagNumber64 = m_tagNumber64 Or (x << 49)
 
         ' A single digit is clamped to 1 and placed at bit 48.
-        x = _max(strIso24631.Substring(6, 1), 1)        'Data block present flag
+        x = clampedValue(strIso24631.Substring(6, 1), 1)        'Data block present flag
         m_dataBlockPresent = (x <> 0)
         m_tagNumber64 = m_tagNumber64 Or (x << 48)
 
         ' Three digits can be at most 999. That fits in the 10-bit country field at bit 38,
         ' which allows up to 1023.
-        x = _max(strIso24631.Substring(7, 3), 999)      'Country Code
+        x = clampedValue(strIso24631.Substring(7, 3), 999)      'Country Code
         m_countryCode = CInt(x)
         m_tagNumber64 = m_tagNumber64 Or (x << 38)
 
         ' Twelve digits can be at most 999999999999. This is below 2^38, so the ID never
         ' reaches the country bits.
-        x = _max(strIso24631.Substring(10, 12), 999999999999)       'National Identification Code
+        x = clampedValue(strIso24631.Substring(10, 12), 999999999999)       'National Identification Code
         m_nationalIdentificationCode = x
         m_tagNumber64 = m_tagNumber64 Or x
 
@@ -409,13 +409,13 @@ Friend Class CTagNumber
         'get the country code ISO bit array from the tagnumber str so that we can stuff
         'the values into the tagnumber64
 
-        Dim x As ULong = _max(strTagnumber.Substring(0, 3), 999)
+        Dim x As ULong = clampedValue(strTagnumber.Substring(0, 3), 999)
         m_countryCode = CInt(x)
         ' Country 982 becomes 982 << 38. It is then ORed with the national ID in the low 38
         ' bits.
         m_tagNumber64 = m_tagNumber64 Or (x << 38)
 
-        x = _max(strTagnumber.Substring(3, 12), 999999999999)
+        x = clampedValue(strTagnumber.Substring(3, 12), 999999999999)
         m_nationalIdentificationCode = x
         ' The national ID takes the low 38 bits, which hold every 12-digit value.
         m_tagNumber64 = m_tagNumber64 Or x
@@ -435,12 +435,12 @@ Friend Class CTagNumber
         'order is important here!! Get countrycode part of tagnumber first and stuff the
         'tagnumber64 int - otherwise it gets massacred
 
-        Dim x As ULong = _max(strTagnumber.Substring(0, 4), 1023)
+        Dim x As ULong = clampedValue(strTagnumber.Substring(0, 4), 1023)
         m_countryCode = CInt(x)
         m_tagNumber64 = m_tagNumber64 Or (x << 38)
 
         ' The 12-digit ID starts at index 4, after the four country digits.
-        x = _max(strTagnumber.Substring(4, 12), 999999999999)
+        x = clampedValue(strTagnumber.Substring(4, 12), 999999999999)
         m_nationalIdentificationCode = x
         m_tagNumber64 = m_tagNumber64 Or x
 
@@ -462,7 +462,7 @@ Friend Class CTagNumber
         m_tagNumber64 = m_tagNumber64 Or (x << 38)
 
         ' The ID starts at index 4 because index 3 is the space.
-        x = _max(strTagnumber.Substring(4, 12), 999999999999)
+        x = clampedValue(strTagnumber.Substring(4, 12), 999999999999)
         m_nationalIdentificationCode = x
         m_tagNumber64 = m_tagNumber64 Or x
 
@@ -478,11 +478,11 @@ Friend Class CTagNumber
         m_tagNumber64 = 0
 
         ' The 4-digit prefix is clamped to 4095 so it fits in the 12 bits from 52 to 63.
-        Dim x As ULong = _max(strTagnumber.Substring(1, 4), 4095)
+        Dim x As ULong = clampedValue(strTagnumber.Substring(1, 4), 4095)
         m_tagNumber64 = m_tagNumber64 Or (x << 52)
 
         ' The 16-digit remainder is clamped to 2^52 - 1 so it can't overlap the prefix bits.
-        x = _max(strTagnumber.Substring(5, 16), 4503599627370495)
+        x = clampedValue(strTagnumber.Substring(5, 16), 4503599627370495)
         m_tagNumber64 = m_tagNumber64 Or x
 
         Return True
@@ -494,15 +494,15 @@ Friend Class CTagNumber
         m_tagNumber64 = 0
 
         Dim x As ULong
-        x = _max(strTagnumber.Substring(1, 1), 7)   'retagging counter
+        x = clampedValue(strTagnumber.Substring(1, 1), 7)   'retagging counter
         m_retaggingCounter = CInt(x)
         m_tagNumber64 = m_tagNumber64 Or (x << 60)
 
-        x = _max(strTagnumber.Substring(2, 2), 31)  'species code
+        x = clampedValue(strTagnumber.Substring(2, 2), 31)  'species code
         m_speciesCode = CInt(x)
         m_tagNumber64 = m_tagNumber64 Or (x << 55)
 
-        x = _max(strTagnumber.Substring(4, 2), 63)  'reserved zone
+        x = clampedValue(strTagnumber.Substring(4, 2), 63)  'reserved zone
         m_reservedZone = CInt(x)
         m_tagNumber64 = m_tagNumber64 Or (x << 49)
 
@@ -518,13 +518,13 @@ Friend Class CTagNumber
 
         ' Four country digits, clamped to 1023, the largest value the 10-bit field at bit 38
         ' can hold.
-        x = _max(strTagnumber.Substring(7, 4), 1023)
+        x = clampedValue(strTagnumber.Substring(7, 4), 1023)
         m_countryCode = CInt(x)
         m_tagNumber64 = m_tagNumber64 Or (x << 38)
 
         ' The 12-digit ID starts at index 11, after 'A', the six flag characters and four
         ' country digits.
-        x = _max(strTagnumber.Substring(11, 12), 999999999999)
+        x = clampedValue(strTagnumber.Substring(11, 12), 999999999999)
         m_nationalIdentificationCode = x
         m_tagNumber64 = m_tagNumber64 Or x
 
@@ -642,8 +642,8 @@ Friend Class CTagNumber
     End Function
 
     '****************************************************************************
-    Private Function _max(ByVal strNum As String, ByVal maxValue As ULong) As ULong
-        ' Val reads leading digits and gives 0 for an empty string. For example, _max("1500",
+    Private Function clampedValue(ByVal strNum As String, ByVal maxValue As ULong) As ULong
+        ' Val reads leading digits and gives 0 for an empty string. For example, clampedValue("1500",
         ' 1023) returns 1023.
         Dim num As ULong = CULng(Val(strNum)) 'do internal conversion
         ' Values above the limit are clamped to maxValue and do not raise an error. This keeps

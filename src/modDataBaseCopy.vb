@@ -7,7 +7,7 @@ Module modDataBaseCopy
     ''' so no line break follows the last row.
     ''' </summary>
     Public Function DataBaseToCsv(ByVal database As abDataBase, ByVal separator As String) As String
-        Dim m_sb As New StringBuilder
+        Dim sb As New StringBuilder
         Dim dt As DataTable = database.DataTable
 
         Dim r, c As Integer
@@ -16,19 +16,19 @@ Module modDataBaseCopy
 
         ' -- columns
         For r = 0 To c
-            m_sb.Append(CCsv.csv_out_string(dt.Columns(r).ToString, separator))
-            If r < c Then m_sb.Append(separator)
+            sb.Append(CCsv.csv_out_string(dt.Columns(r).ToString, separator))
+            If r < c Then sb.Append(separator)
         Next
 
         ' -- datarows
         For Each row As DataRow In dt.Rows
             If row.Item(0).ToString <> "" Then
-                m_sb.AppendLine()
-                m_sb.Append(CCsv.csv_out_dataRow(row, separator))
+                sb.AppendLine()
+                sb.Append(CCsv.csv_out_dataRow(row, separator))
             End If
         Next
 
-        DataBaseToCsv = m_sb.ToString
+        DataBaseToCsv = sb.ToString
 
     End Function
 

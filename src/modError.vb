@@ -28,10 +28,10 @@ Module modError
         ERROR_IN_FIELD_DEFINITONS = -41
     End Enum
 
-    Dim m_lastExeceptionMessage As String
+    Dim m_lastExceptionMessage As String
 
-    Public Function getLatExceptionMessage() As String
+    Public Function getLastExceptionMessage() As String
         ' Returns the stored message as it is; it is Nothing until something assigns it.
-        Return m_lastExeceptionMessage
+        Return m_lastExceptionMessage
     End Function
 End Module

@@ -4,7 +4,7 @@ Module modException
     ''' This type only forwards the message and inner exception to Exception.
     ''' </summary>
     <Serializable()> _
-    Public Class todo_ProblemException
+    Public Class ProblemException
         Inherits Exception
 
         Public Sub New(ByVal message As String)
