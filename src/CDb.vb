@@ -2,8 +2,6 @@ Imports System.IO
 
 ''' <summary>
 ''' common use database functions
-''' </summary>
-''' <summary>
 ''' Locates, reads and writes the four binary files that make up one database table on the card:
 ''' header, field definitions, index and records. Shared overloads build paths from a drive name and
 ''' a table number. Instance methods use the object's DriveNameSdCard and DataBaseNumber, and keep

@@ -80,7 +80,7 @@ Class CDbRecord
         Next i
     End Sub
 
-#Region "Drafts"
+#Region "Structures"
 
     Public Structure db_field_header_t
         Public crc16 As UInt16
