@@ -53,14 +53,12 @@ Friend Class CDbFieldInRecord
         If byteArray.Length > 2 Then Me.m_flags = byteArray(2)
         If byteArray.Length > 3 Then
             Select Case Me.m_defFieldType
-                Case CDb.FIELDTYPES.DBFTYP_ALERTNO, CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_INDEX
-                    ' Numeric types turn the big-endian value back into text; type 21 is signed,
-                    ' so FF FF reads as -1.
-                    If Me.m_defFieldType = CDb.FIELDTYPES.DBFTYP_ALERTNO Then
-                        Me.m_text = CConvert.bytes_2_to_int16_be(byteArray, 3)
-                    Else
-                        Me.m_text = CConvert.bytes_2_to_uint16_be(byteArray, 3)
-                    End If
+                ' Numeric types turn the big-endian value back into text; type 21 is signed,
+                ' so FF FF reads as -1.
+                Case CDb.FIELDTYPES.DBFTYP_ALERTNO
+                    Me.m_text = CConvert.bytes_2_to_int16_be(byteArray, 3)
+                Case CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_INDEX
+                    Me.m_text = CConvert.bytes_2_to_uint16_be(byteArray, 3)
                 Case Else
                     Me.m_text = CConvert.byteArrayToString(byteArray, 3)
             End Select
