@@ -13,8 +13,8 @@ Class CDbRecord
     ''' The field types stored as a 2-byte big-endian number: alarm number and selection index.
     ''' </summary>
     Friend Enum DbFieldType
-        FieldInt16 = 21
-        FieldUint16 = &H33
+        FieldInt16 = CDb.FIELDTYPES.DBFTYP_ALERTNO
+        FieldUint16 = CDb.FIELDTYPES.DBFTYP_EXT_SELECTION_INDEX
     End Enum
 
     ' ---------------------------
